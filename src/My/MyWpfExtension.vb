@@ -67,12 +67,7 @@ Namespace My
             End Get
         End Property
 
-        ''' <summary>
-        ''' The attribute names the base type Window and the create and dispose methods used for
-        ''' every window property in this class.
-        ''' </summary>
-        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Never), _
-         MyGroupCollection("System.Windows.Window", "Create__Instance__", "Dispose__Instance__", "My.MyWpfExtenstionModule.Windows")> _
+        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Never)> _
         Friend NotInheritable Class MyWindows
             Public m_Logon As Logon
             <Global.System.Diagnostics.DebuggerNonUserCodeAttribute()> _
