@@ -154,7 +154,11 @@ Namespace My
                         Global.WpfApplication1.My.MyWpfExtension.MyWindows.s_WindowBeingCreated = New Global.System.Collections.Hashtable()
                     End If
                     Global.WpfApplication1.My.MyWpfExtension.MyWindows.s_WindowBeingCreated.Add(GetType(T), Nothing)
-                    Return New T()
+                    Try
+                        Return New T()
+                    Finally
+                        Global.WpfApplication1.My.MyWpfExtension.MyWindows.s_WindowBeingCreated.Remove(GetType(T))
+                    End Try
                 Else
                     Return instance
                 End If
