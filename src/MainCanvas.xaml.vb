@@ -162,7 +162,7 @@ Public Class MainCanvas
         Dim oReader As OleDbDataReader = Nothing
         Dim SqlStr As String = "INSERT INTO Configuration " &
          " (ControlName, Title) VALUES ( ?, ? )"
-        Dim strAccessConn As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & """" & "C:\Data\Projects\Renrara Components\.NET\WPF_RTS\WpfApplication1\WpfApplication1\Database.accdb" & """"
+        Dim strAccessConn As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & """" & "|DataDirectory|\Database.accdb" & """"
         Dim AccessConn As New OleDbConnection(strAccessConn)
         Dim oCommand As New OleDbCommand(SqlStr)
         ' OLE DB binds "?" placeholders by position, not by name, so these must be added in the
@@ -188,7 +188,7 @@ Public Class MainCanvas
         ' Creates one window per row, in reader order. If the query fails, no windows are created.
         Dim oReader As OleDbDataReader = Nothing
         Dim SqlStr As String = String.Format("SELECT ControlName, Title FROM Configuration")
-        Dim strAccessConn As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & """" & "C:\Data\Projects\Renrara Components\.NET\WPF_RTS\WpfApplication1\WpfApplication1\Database.accdb" & """"
+        Dim strAccessConn As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & """" & "|DataDirectory|\Database.accdb" & """"
         Dim AccessConn As New OleDbConnection(strAccessConn)
         Dim oCommand As New OleDbCommand(SqlStr)
         oCommand.Connection = AccessConn
