@@ -158,7 +158,7 @@ Public Class MainCanvas
     ''' Add control to DB
     ''' </summary>
     Public Sub AddControl(ByVal Title As String, ByVal ControlName As String)
-        ' Adds one panel row. A failed insert is silently ignored.
+        ' Adds one panel row. If the database can't be opened or the insert fails, a message shows.
         Dim oReader As OleDbDataReader = Nothing
         Dim SqlStr As String = "INSERT INTO Configuration " &
          " (ControlName, Title) VALUES ( ?, ? )"
@@ -170,14 +170,14 @@ Public Class MainCanvas
         oCommand.Parameters.AddWithValue("ControlName", ControlName)
         oCommand.Parameters.AddWithValue("Title", Title)
         oCommand.Connection = AccessConn
-        AccessConn.Open()
 
         Try
-
+            AccessConn.Open()
             oCommand.ExecuteNonQuery()
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
+        AccessConn.Close()
 
     End Sub
 
@@ -207,8 +207,10 @@ Public Class MainCanvas
                 CreateWindow(sTitle, sControlName)
 
             End While
+            oReader.Close()
 
         End If
+        AccessConn.Close()
 
     End Sub
 
