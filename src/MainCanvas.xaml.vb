@@ -23,8 +23,6 @@ Public Class MainCanvas
     Private m_sLayout As String
 
     Private Sub TabCanvasTabClosing(ByVal sender As System.Object, ByVal e As DevComponents.WpfEditors.TabClosingRoutedEventArgs)
-        Dim sText As String = ""
-
         If MessageBox.Show("Close tab?? ", "Closing event", MessageBoxButton.YesNo) = MessageBoxResult.No Then
             e.Cancel = True
         End If
@@ -159,7 +157,6 @@ Public Class MainCanvas
     ''' </summary>
     Public Sub AddControl(ByVal Title As String, ByVal ControlName As String)
         ' Adds one panel row. If the database can't be opened or the insert fails, a message shows.
-        Dim oReader As OleDbDataReader = Nothing
         Dim SqlStr As String = "INSERT INTO Configuration " &
          " (ControlName, Title) VALUES ( ?, ? )"
         Dim strAccessConn As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & """" & "|DataDirectory|\Database.accdb" & """"
@@ -187,7 +184,7 @@ Public Class MainCanvas
     Public Sub LoadControls()
         ' Creates one window per row, in reader order. If the query fails, no windows are created.
         Dim oReader As OleDbDataReader = Nothing
-        Dim SqlStr As String = String.Format("SELECT ControlName, Title FROM Configuration")
+        Dim SqlStr As String = "SELECT ControlName, Title FROM Configuration"
         Dim strAccessConn As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & """" & "|DataDirectory|\Database.accdb" & """"
         Dim AccessConn As New OleDbConnection(strAccessConn)
         Dim oCommand As New OleDbCommand(SqlStr)
@@ -277,8 +274,7 @@ Public Class MainCanvas
 
         '' Assign window title
         win.Header = Title
-        Dim uc As UserControl = New GridQueues
-        win.Content = uc
+        win.Content = New GridQueues
         dockGroup.Items.Add(win)
         win.IsSelected = True
 
